@@ -1,0 +1,240 @@
+Module HitCheckModule
+
+    ''' <summary>
+    ''' Shots against enemies run first. Bullet and body hits are skipped while the ship is
+    ''' invincible, but power-ups are still collected then.
+    ''' </summary>
+    Public Sub HitCheckMain()
+
+        HitCheckSE()
+
+        If P6isInvincible() = False Then
+            HitCheckPB()
+            HitCheckPE()
+        End If
+
+        HitCheckPP()
+
+    End Sub
+
+    Public Sub HitCheckSE()
+
+        Dim I As Integer, J As Integer
+
+        For I = 0 To EnemiesMAX()
+
+            If EnemyExist(I) = True Then
+
+                Dim SX As Double, SY As Double, SW As Double, SH As Double
+                SX = EnX(I)
+                SY = EnY(I)
+                SW = EnW(I)
+                SH = EnH(I)
+
+                For J = 0 To ShotsMAX()
+
+                    If ShotExist(J) = True Then
+
+                        Dim EX As Double, EY As Double, EW As Double, EH As Double
+                        EX = ShotX(J)
+                        EY = ShotY(J)
+                        EW = ShotW(J)
+                        EH = ShotH(J)
+
+                        If IsHit(SX, SY, SW, SH, EX, EY, EW, EH) = True Then
+
+                            Dim Pow As Integer
+
+                            Pow = ShotPow(J)
+                            damageEnemy(I, Pow)
+                            eraseShot(J)
+                            ' Leaving the shot loop means each enemy takes at most one shot per
+                            ' frame.
+                            Exit For
+
+                        End If
+
+                    End If
+
+                Next
+
+            End If
+
+        Next
+
+    End Sub
+
+    Public Sub HitCheckPB()
+
+        If P6Exist() = False Then Exit Sub
+
+        Dim I As Integer
+
+        Dim EX As Integer, EY As Integer
+        ' The player's hurtbox is a 6x6 square around the ship's centre, rounded to Integer. For
+        ' example, X 320 and width 32 give a centre of 336, so EX is 333.
+        EX = P6X() + P6W() / 2
+        EY = P6Y() + P6H() / 2
+
+        Dim EW As Double, EH As Double
+
+        EW = 6
+        EH = 6
+
+        EX = EX - 3
+        EY = EY - 3
+
+        For I = 0 To BalletsMax()
+
+            If BalletExist(I) = True Then
+
+                Dim SX As Double, SY As Double, SW As Double, SH As Double
+                SX = balX(I)
+                SY = balY(I)
+                SW = balW()
+                SH = balH()
+
+                If IsHit(EX, EY, EW, EH, SX, SY, SW, SH) = True And P6isInvincible() = False Then
+
+                    DamageP6(1)
+                    eraseBallet(I)
+                    ' Only one bullet can hurt per frame, because the first hit makes the ship
+                    ' invincible or destroys it.
+                    Exit For
+
+                End If
+
+            End If
+
+        Next
+
+    End Sub
+
+    Public Sub HitCheckPE()
+
+        If P6Exist() = False Then Exit Sub
+
+        Dim I As Integer
+
+        Dim PX As Integer, PY As Integer
+
+        PX = P6X() + P6W() / 2
+        PY = P6Y() + P6H() / 2
+
+        Dim PW As Double, PH As Double
+        PW = 6
+        PH = 6
+        PX = PX - 3
+        PY = PY - 3
+
+        For I = 0 To EnemiesMAX()
+
+            If EnemyExist(I) = True Then
+
+                Dim EX As Double, EY As Double, EW As Double, EH As Double
+                EX = EnX(I)
+                EY = EnY(I)
+                EW = EnW(I)
+                EH = EnH(I)
+
+                ' Invincibility is checked again because HitCheckPB may have damaged the ship
+                ' earlier in this frame. That keeps a bullet hit and a body hit from both landing.
+                If IsHit(PX, PY, PW, PH, EX, EY, EW, EH) = True And P6isInvincible() = False Then
+
+                    ' Enemy class 0 costs 1 HP. Any other class costs 3, which destroys the ship
+                    ' even at the maximum of 3 HP.
+                    If EnCls(I) = 0 Then
+                        DamageP6(1)
+                    Else
+                        DamageP6(3)
+                    End If
+
+                    eraseEnemy(I)
+                    Exit For
+
+                End If
+
+            End If
+
+        Next
+
+    End Sub
+
+    Public Sub HitCheckPP()
+
+        If P6Exist() = False Then Exit Sub
+
+        Dim EX As Double, EY As Double, EW As Double, EH As Double '自分用
+
+        ' Pickups use the full sprite box, not the 6x6 hurtbox. There is no Exit For, so several
+        ' power-ups can be taken in one frame.
+        EX = P6X()
+        EY = P6Y()
+        EW = P6W()
+        EH = P6H()
+
+        Dim I As Integer
+        For I = 0 To PowMax()
+
+            If PowExist(I) = True Then
+
+                Dim SX As Double, SY As Double, SW As Double, SH As Double
+                Dim Pow As Integer
+
+                SX = PowX(I)
+                SY = PowY(I)
+                SW = PowW(I)
+                SH = PowH(I)
+
+                If IsHit(EX, EY, EW, EH, SX, SY, SW, SH) = True Then
+
+                    Pow = PowType(I)
+
+                    ' A type other than 0 or 1 is erased with no effect.
+                    If Pow = 0 Then
+                        P6PowerUp()
+                    ElseIf Pow = 1 Then
+                        P6GainBomb()
+                    End If
+
+                    erasePow(I)
+
+                End If
+
+            End If
+
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Hit when each axis distance between the reference points is within half the summed sizes,
+    ''' and touching counts. For example, widths 6 and 20 give 13, so points 13 apart still hit.
+    ''' </summary>
+    Public Function IsHit(
+                          ByVal px1 As Double, ByVal py1 As Double,
+                          ByVal pw1 As Double, ByVal ph1 As Double,
+                          ByVal px2 As Double, ByVal py2 As Double,
+                          ByVal pw2 As Double, ByVal ph2 As Double
+                          ) As Boolean
+
+        Dim ret_val As Boolean = False
+
+        Dim hitx As Double
+        Dim hity As Double
+
+        hitx = Math.Abs(px1 - px2)
+        hity = Math.Abs(py1 - py2)
+
+        Dim vw As Double, vh As Double
+
+        vw = (pw1 + pw2) / 2
+        vh = (ph1 + ph2) / 2
+
+        If hitx <= vw And hity <= vh Then ret_val = True
+
+        Return ret_val
+
+    End Function
+
+End Module
