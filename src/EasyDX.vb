@@ -15,11 +15,11 @@ Module EasyDX
         Dim i As Integer
 
         ' Until it is loaded, a slot holds -1, the DX Library's invalid handle.
-        For i = 0 To 20
+        For i = 0 To UBound(vImage)
             vImage(i) = -1
         Next
 
-        For i = 0 To 6
+        For i = 0 To UBound(vSound)
             vSound(i) = -1
         Next
 
