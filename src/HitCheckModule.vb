@@ -208,8 +208,9 @@ Module HitCheckModule
     End Sub
 
     ''' <summary>
-    ''' Hit when each axis distance between the reference points is within half the summed sizes,
-    ''' and touching counts. For example, widths 6 and 20 give 13, so points 13 apart still hit.
+    ''' Boxes are given by their top-left corners. Hit when each axis distance between the centres
+    ''' is within half the summed sizes, and touching counts. For example, widths 6 and 20 give 13,
+    ''' so centres 13 apart still hit.
     ''' </summary>
     Public Function IsHit(
                           ByVal px1 As Double, ByVal py1 As Double,
@@ -223,8 +224,8 @@ Module HitCheckModule
         Dim hitx As Double
         Dim hity As Double
 
-        hitx = Math.Abs(px1 - px2)
-        hity = Math.Abs(py1 - py2)
+        hitx = Math.Abs((px1 + pw1 / 2) - (px2 + pw2 / 2))
+        hity = Math.Abs((py1 + ph1 / 2) - (py2 + ph2 / 2))
 
         Dim vw As Double, vh As Double
 

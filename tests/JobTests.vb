@@ -201,6 +201,13 @@ Public Class JobTests
     <Fact>
     Public Sub ShotEnemiesScoreExplodeAndDropAndABossRestartsTheScroll()
         NewGame()
+        createEnemy(0, 310, 420)
+        createEnemy(0, 350, 420)
+        createShot()
+        HitCheckSE()
+        Assert.Equal({False, True}, {EnemyExist(0), EnemyExist(1)})
+
+        NewGame()
         createEnemy(0, 320, 420)
         createShot()
         HitCheckSE()

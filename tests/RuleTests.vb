@@ -5,9 +5,9 @@ Public Class RuleTests
 
     <Fact>
     Public Sub BoxesHitWhenTouchingAndMissWhenJustApart()
-        Assert.True(IsHit(0, 0, 6, 6, 13, 13, 20, 20))
-        Assert.False(IsHit(0, 0, 6, 6, 13.5, 0, 20, 20))
-        Assert.False(IsHit(0, 0, 6, 6, 0, 13.5, 20, 20))
+        Assert.True(IsHit(0, 0, 6, 6, 6, 6, 20, 20))
+        Assert.False(IsHit(0, 0, 6, 6, 6.5, 0, 20, 20))
+        Assert.False(IsHit(0, 0, 6, 6, 0, 6.5, 20, 20))
     End Sub
 
     <Fact>
