@@ -70,7 +70,7 @@ Module PowModule
         Dim PowID As Integer
         Dim i As Integer
 
-        PowID = 0
+        PowID = -1
 
         For i = 0 To POW_MAX
             If Not PowExist(i) Then

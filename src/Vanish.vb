@@ -190,13 +190,13 @@ Public Class Vanish
 
         vCnt = vCnt + 1
 
-        ' Each frame index is held for 3 calls; erase is flagged once the index passes 6.
+        ' Each frame index is held for 3 calls; erase is flagged once it passes the last cell, 5.
         If vCnt > 2 Then
             vIndex = vIndex + 1
             vCnt = 0
         End If
 
-        If vIndex > 6 Then
+        If vIndex > 5 Then
             fErase = DTRUE
         End If
 
@@ -242,7 +242,7 @@ Public Class VanishBig
             vCnt = 0
         End If
 
-        If vIndex > 6 Then
+        If vIndex > 5 Then
             fErase = DTRUE
         End If
 

@@ -226,7 +226,7 @@ Public Class JobTests
         createEnemy(6, 256, 0)
         damageEnemy(0, 30)
         Assert.Equal(3530, Score())
-        For i = 1 To 27
+        For i = 1 To 23
             GameMain()
         Next
         Assert.Equal(1001, YPos())
