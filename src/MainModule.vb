@@ -20,7 +20,7 @@ Module MainModule
 
         DxInit()
 
-        Func = 0
+        Func = FUNC_INIT
 
         Do While True
 
@@ -28,36 +28,36 @@ Module MainModule
 
             Select Case Func
 
-                Case 0
+                Case FUNC_INIT
                     ImageLoad()
                     GameInit()
-                    Func = 50
+                    Func = FUNC_GAMEINIT
 
-                Case 50
+                Case FUNC_GAMEINIT
                     GameInit()
-                    Func = 100
+                    Func = FUNC_TITLE
 
-                Case 100
+                Case FUNC_TITLE
                     Title()
 
-                Case 200
+                Case FUNC_PLAYINIT
                     PlayInit()
-                    Func = 250
+                    Func = FUNC_STAGEINIT
 
-                Case 250
+                Case FUNC_STAGEINIT
                     StageInit()
-                    Func = 300
+                    Func = FUNC_MAIN
 
-                Case 300
+                Case FUNC_MAIN
                     GameMain()
 
-                Case 400
+                Case FUNC_CLEAR
                     Clear()
 
-                Case 500
+                Case FUNC_GAMEOVER
                     GameOver()
 
-                Case 600
+                Case FUNC_QUIT
                     Exit Do
 
             End Select
@@ -79,7 +79,7 @@ Module MainModule
         DX.ChangeWindowMode(WindowMode)
         DX.DxLib_Init()
         DX.SetWindowText(sTitle)
-        DX.SetDrawScreen(-2)
+        DX.SetDrawScreen(DX.DX_SCREEN_BACK)
 
         EasyDXInit()
 
@@ -89,45 +89,45 @@ Module MainModule
 
         Dim vRet As Integer
 
-        ' Any load failure shows the code and ends the program. Slot numbers must match their
-        ' users: backgrounds 13–16 come from 12 + stage, power-ups 18–19 come from 18 + type, and
-        ' sound 6 is the BGM that is stopped and started by number.
-        vRet = LoadImage(0, "m\title.bmp")
+        ' Any load failure shows the code and ends the program. GameMain draws background 12 +
+        ' stage and Pow picks G_POW_P + type, so G_AREA1 to G_AREA4 and G_POW_P, G_POW_B keep
+        ' their order.
+        vRet = LoadImage(G_TITLE, "m\title.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(17, "m\over.bmp")
+        vRet = LoadImage(G_OVER, "m\over.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(1, "m\p6.bmp")
+        vRet = LoadImage(G_P6, "m\p6.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(2, "m\shot1.bmp")
+        vRet = LoadImage(G_SHOT1, "m\shot1.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(3, "m\shot2.bmp")
+        vRet = LoadImage(G_SHOT2, "m\shot2.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(4, "m\qd.bmp")
+        vRet = LoadImage(G_QD, "m\qd.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
@@ -135,56 +135,56 @@ Module MainModule
         End If
 
 
-        vRet = LoadImage(5, "m\cas.bmp")
+        vRet = LoadImage(G_CASSET, "m\cas.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(6, "m\algo.bmp")
+        vRet = LoadImage(G_ALGO, "m\algo.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(7, "m\cart.bmp")
+        vRet = LoadImage(G_CART, "m\cart.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(8, "m\tamori.bmp")
+        vRet = LoadImage(G_TAMORI, "m\tamori.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(9, "m\mz700.bmp")
+        vRet = LoadImage(G_MZ700, "m\mz700.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(10, "m\mz80.bmp")
+        vRet = LoadImage(G_MZ80, "m\mz80.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(11, "m\mz2500.bmp")
+        vRet = LoadImage(G_MZ2500, "m\mz2500.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(12, "m\bal.bmp")
+        vRet = LoadImage(G_BAL, "m\bal.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
@@ -193,21 +193,21 @@ Module MainModule
 
         loadVanish()
 
-        vRet = LoadImage(18, "m\pow1.bmp")
+        vRet = LoadImage(G_POW_P, "m\pow1.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(19, "m\pow2.bmp")
+        vRet = LoadImage(G_POW_B, "m\pow2.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(20, "m\bombeffect.bmp")
+        vRet = LoadImage(G_BOMB, "m\bombeffect.bmp")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
@@ -215,73 +215,73 @@ Module MainModule
         End If
 
         '背景画像読み込み
-        vRet = LoadImage(13, "m\back_s1.bmp") '背景画像
+        vRet = LoadImage(G_AREA1, "m\back_s1.bmp") '背景画像
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(14, "m\back_s2.bmp") '背景画像
+        vRet = LoadImage(G_AREA2, "m\back_s2.bmp") '背景画像
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(15, "m\back_s3.bmp") '背景画像
+        vRet = LoadImage(G_AREA3, "m\back_s3.bmp") '背景画像
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadImage(16, "m\back_s4.bmp") '背景画像
+        vRet = LoadImage(G_AREA4, "m\back_s4.bmp") '背景画像
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(0, "m\shot.mp3")
-
-        If vRet <> 0 Then
-            MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
-            Quit()
-        End If
-
-        vRet = LoadSound(1, "m\bomb.wav")
+        vRet = LoadSound(S_SHOT, "m\shot.mp3")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(2, "m\down.wav")
+        vRet = LoadSound(S_BOMB, "m\bomb.wav")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(3, "m\shock.wav")
+        vRet = LoadSound(S_SHOTDOWN, "m\down.wav")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(4, "m\over.mp3")
+        vRet = LoadSound(S_DAMAGE, "m\shock.wav")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(5, "m\powerup.wav")
+        vRet = LoadSound(S_GAMEOVER, "m\over.mp3")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
             Quit()
         End If
 
-        vRet = LoadSound(6, "m\BGM.ogg")
+        vRet = LoadSound(S_POWERUP, "m\powerup.wav")
+
+        If vRet <> 0 Then
+            MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
+            Quit()
+        End If
+
+        vRet = LoadSound(S_BGM, "m\BGM.ogg")
 
         If vRet <> 0 Then
             MsgBox("エラーコード:" & Str(vRet), MsgBoxStyle.Critical)
@@ -299,11 +299,11 @@ Module MainModule
     Public Sub Title()
 
         drawInfo()
-        DrawBack(0)
+        DrawBack(G_TITLE)
 
-        Joypad(4097)
+        Joypad(DX.DX_INPUT_KEY_PAD1)
 
-        If Strig() And 8 Then Func = 200
+        If Strig() And 8 Then Func = FUNC_PLAYINIT
 
     End Sub
 
@@ -337,28 +337,28 @@ Module MainModule
         vScrollY = 0
         vGameTime = 0
 
-        PlayBGM(6)
+        PlayBGM(S_BGM)
 
     End Sub
 
     Public Sub GameMain()
 
-        ' A finished fade in mode 1 is the stage-clear path, and any other mode leads to game
+        ' A finished FADE_CLEAR fade is the stage-clear path, and any other mode leads to game
         ' over. The rest of this frame still runs before the new Func takes effect.
         If FadeMode() AndAlso Fade() Then
 
-            If FadeMode() = 1 Then
+            If FadeMode() = FADE_CLEAR Then
 
-                Func = 400
+                Func = FUNC_CLEAR
 
             Else
 
-                StopBGM(6)
-                PlaySE(4)
+                StopBGM(S_BGM)
+                PlaySE(S_GAMEOVER)
 
                 vGameOverTime = 180
 
-                Func = 500
+                Func = FUNC_GAMEOVER
 
             End If
 
@@ -392,7 +392,7 @@ Module MainModule
             pX = 160 + dxRnd(296)
             pY = 0
 
-            createPow(0, pX, pY)
+            createPow(P_POW, pX, pY)
 
         End If
 
@@ -401,7 +401,7 @@ Module MainModule
             pX = 160 + dxRnd(296)
             pY = 0
 
-            createPow(1, pX, pY)
+            createPow(P_BOMB, pX, pY)
 
         End If
 
@@ -409,13 +409,13 @@ Module MainModule
 
             vScrollY = vScrollY + 1
 
-            ' The stage ends after 2400 scrolled frames. SetFade(1) is used only when no fade is
+            ' The stage ends after 2400 scrolled frames. The clear fade starts only when no fade is
             ' running, so a fade already in progress wins.
             If vScrollY = 2400 Then
 
-                StopBGM(6)
+                StopBGM(S_BGM)
 
-                If FadeMode() = 0 Then SetFade(1)
+                If FadeMode() = FADE_NONE Then SetFade(FADE_CLEAR)
 
             End If
 
@@ -438,7 +438,7 @@ Module MainModule
 
         End If
 
-        Func = 250
+        Func = FUNC_STAGEINIT
 
     End Sub
 
@@ -446,13 +446,13 @@ Module MainModule
 
         CancelFade()
         drawInfo()
-        DrawBack(17)
+        DrawBack(G_OVER)
 
         vGameOverTime = vGameOverTime - 1
 
         ' The game-over screen stays for 180 frames, then returns to the title. Func 100 skips
         ' GameInit, so the high score lasts the session.
-        If vGameOverTime <= 0 Then Func = 100
+        If vGameOverTime <= 0 Then Func = FUNC_TITLE
 
     End Sub
 
@@ -462,7 +462,7 @@ Module MainModule
 
         ' Or evaluates both sides, so ProcessMessage runs every frame, even when key code 1 is
         ' down.
-        If DX.ProcessMessage = -1 Or DX.CheckHitKey(1) = 1 Then
+        If DX.ProcessMessage = -1 Or DX.CheckHitKey(DX.KEY_INPUT_ESCAPE) = 1 Then
 
             ret_val = 1
 
