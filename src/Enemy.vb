@@ -45,50 +45,50 @@ Public Class Enemy
         fType = pType
         Select Case fType
             Case 0
-                Me.Handle = EasyDX.ImageHnd(4)
+                Me.Handle = EasyDX.ImageHnd(G_QD)
                 fMoveTime = 70      '移動時間         70
                 fStayTime = 1       '停止時間          1
                 fFireFlag = pFire   '攻撃有無        外部引数
                 fSpeed = SLOW
             Case 1
-                Me.Handle = EasyDX.ImageHnd(5)
+                Me.Handle = EasyDX.ImageHnd(G_CASSET)
                 fMoveTime = 70
                 fStayTime = 10
                 fFireFlag = True
                 fSpeed = SLOW
             Case 2
-                Me.Handle = EasyDX.ImageHnd(6)
+                Me.Handle = EasyDX.ImageHnd(G_ALGO)
                 fMoveTime = 60
                 fStayTime = 1
                 fFireFlag = pFire
                 fSpeed = FAST
             Case 3
-                Me.Handle = EasyDX.ImageHnd(7)
+                Me.Handle = EasyDX.ImageHnd(G_CART)
                 fMoveTime = 50
                 fStayTime = 10
                 fFireFlag = True
                 fAttackTime = 5
                 fSpeed = FAST
             Case 4
-                Me.Handle = EasyDX.ImageHnd(8)
+                Me.Handle = EasyDX.ImageHnd(G_TAMORI)
                 fMoveTime = 50
                 fStayTime = 1
                 fFireFlag = pFire
                 fSpeed = SLOW
             Case 5
-                Me.Handle = EasyDX.ImageHnd(9)
+                Me.Handle = EasyDX.ImageHnd(G_MZ700)
                 fMoveTime = 40
                 fStayTime = 60
                 fFireFlag = True
                 fAttackTime = 20
                 fSpeed = SLOW
             Case 6
-                Me.Handle = EasyDX.ImageHnd(10)
+                Me.Handle = EasyDX.ImageHnd(G_MZ80)
                 fFireFlag = True
                 fAttackTime = 30
                 fSpeed = SLOW
             Case 7
-                Me.Handle = EasyDX.ImageHnd(11)
+                Me.Handle = EasyDX.ImageHnd(G_MZ2500)
                 fFireFlag = True
                 fAttackTime = 25
                 fSpeed = SLOW
@@ -152,10 +152,10 @@ Public Class Enemy
         End If
 
         If fType < 6 Then
-            Me.Revise = 0
+            Me.Revise = DFALSE
         Else
 
-            Me.Revise = 1
+            Me.Revise = DTRUE
         End If
         fBreak = False
 
@@ -396,17 +396,17 @@ Public Class Enemy
     End Sub
 
     ''' <summary>
-    ''' Returns 0 for types 0 to 4, 1 for type 5 and 2 for bosses. The module uses it to choose the
-    ''' power-up drop and the explosion size.
+    ''' Returns EC_ZAKO for types 0 to 4, EC_BIGZAKO for type 5 and EC_BOSS for bosses. The module
+    ''' uses it to choose the power-up drop and the explosion size.
     ''' </summary>
     Public ReadOnly Property EnemyClass
         Get
             If fType <= 4 Then
-                Return 0
+                Return EC_ZAKO
             ElseIf fType = 5 Then
-                Return 1
+                Return EC_BIGZAKO
             ElseIf fType >= 6 Then
-                Return 2
+                Return EC_BOSS
             Else
                 '戻り値のデフォルトはあり得ない
                 Return -1

@@ -44,14 +44,14 @@ Module EnemyModule
         If oEnemy(pEn).Broken Then
             gainScore(EnScr(pEn))
 
-            If oEnemy(pEn).EnemyClass = 1 Then
-                createPow(0, EnX(pEn), EnY(pEn))
+            If oEnemy(pEn).EnemyClass = EC_BIGZAKO Then
+                createPow(P_POW, EnX(pEn), EnY(pEn))
             End If
 
-            EasyDX.PlaySE(2)
+            EasyDX.PlaySE(S_SHOTDOWN)
 
 
-            If oEnemy(pEn).EnemyClass = 2 Then
+            If oEnemy(pEn).EnemyClass = EC_BOSS Then
                 VanishBigMake(EnX(pEn), EnY(pEn), 128, 64)
             Else
                 VanishMake(EnX(pEn), EnY(pEn))
@@ -390,8 +390,8 @@ Module EnemyModule
         For i = 0 To ENEMIES_MAX
             If EnemyExist(i) Then
                 oEnemy(i).MoveEx()
-                ' Enemies whose Out reports 1 are freed in the same pass.
-                If oEnemy(i).Out = 1 Then
+                ' Enemies whose Out is set are freed in the same pass.
+                If oEnemy(i).Out = DTRUE Then
                     eraseEnemy(i)
                 End If
             End If

@@ -141,9 +141,9 @@ Module HitCheckModule
                 ' earlier in this frame. That keeps a bullet hit and a body hit from both landing.
                 If IsHit(PX, PY, PW, PH, EX, EY, EW, EH) = True And P6isInvincible() = False Then
 
-                    ' Enemy class 0 costs 1 HP. Any other class costs 3, which destroys the ship
+                    ' A small enemy costs 1 HP. Any other class costs 3, which destroys the ship
                     ' even at the maximum of 3 HP.
-                    If EnCls(I) = 0 Then
+                    If EnCls(I) = EC_ZAKO Then
                         DamageP6(1)
                     Else
                         DamageP6(3)
@@ -190,10 +190,10 @@ Module HitCheckModule
 
                     Pow = PowType(I)
 
-                    ' A type other than 0 or 1 is erased with no effect.
-                    If Pow = 0 Then
+                    ' A type other than P_POW or P_BOMB is erased with no effect.
+                    If Pow = P_POW Then
                         P6PowerUp()
-                    ElseIf Pow = 1 Then
+                    ElseIf Pow = P_BOMB Then
                         P6GainBomb()
                     End If
 

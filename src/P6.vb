@@ -9,10 +9,10 @@ Public Class P6
 
     Public Sub New()
 
-        Handle = ImageHnd(1)
+        Handle = ImageHnd(G_P6)
         X = 320
         Y = 480 - Height
-        Revise = 1
+        Revise = DTRUE
 
         fHP = 3
         fPow = 0
@@ -42,7 +42,7 @@ Public Class P6
 
     Public Sub PowerUp()
 
-        PlaySE(5)
+        PlaySE(S_POWERUP)
 
         ' The first pickup turns power on. Later pickups while powered pay the bonus and restore 1
         ' HP, up to 3.
@@ -63,7 +63,7 @@ Public Class P6
 
     Public Sub gainBomb()
 
-        PlaySE(5)
+        PlaySE(S_POWERUP)
 
         ' At the limit of 3 bombs, a pickup gives 10000 points instead.
         If fBomb < 3 Then

@@ -39,7 +39,7 @@ Module P6Module
 
         If P6Exist() = False Then Exit Sub
 
-        Joypad(4097)
+        Joypad(DX.DX_INPUT_KEY_PAD1)
 
         Dim vSt As Double
         Dim vSb As Double
@@ -165,7 +165,7 @@ Module P6Module
 
         End If
 
-        PlaySE(3)
+        PlaySE(S_DAMAGE)
 
     End Sub
 

@@ -6,11 +6,11 @@ Public Class Pow
     Public Sub New(pType As Integer, pX As Double, pY As Double)
 
         fType = pType
-        ' The image slot is 18 + type, so type 0 uses slot 18 and type 1 uses slot 19.
-        Handle = ImageHnd(18 + pType)
+        ' The picture is G_POW_P + type, so P_POW uses G_POW_P and P_BOMB uses G_POW_B.
+        Handle = ImageHnd(G_POW_P + pType)
         X = pX
         Y = pY
-        Revise = 0
+        Revise = DFALSE
 
     End Sub
 

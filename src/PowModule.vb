@@ -26,10 +26,9 @@ Module PowModule
 
         For i = 0 To POW_MAX
             If PowExist(i) Then
-                ' Items fall 2 pixels per call and are removed once Out is set; 1 is the DTRUE
-                ' value.
+                ' Items fall 2 pixels per call and are removed once Out is set.
                 oPow(i).Move(0, 2)
-                If oPow(i).Out = 1 Then
+                If oPow(i).Out = DTRUE Then
                     erasePow(i)
                 End If
             End If
