@@ -195,12 +195,12 @@ Public Class Enemy
             End If
 
         Else
-            If X <= 160 Then
+            If X <= SCREEN_X Then
 
                 fVX = -1 * fVX
             End If
 
-            If X + Width >= 480 Then
+            If X + Width >= SCREEN_X + SCREEN_W Then
 
                 fVX = -1 * fVX
             End If

@@ -28,33 +28,33 @@ Public Class Sprite
         fX += pVX
         fY += pVY
 
-        If fX < 160 Then
+        If fX < SCREEN_X Then
             If fHosei = DTRUE Then
-                fX = 160
+                fX = SCREEN_X
             Else
                 fOut = DTRUE
             End If
         End If
 
-        If fX + fW > 480 Then
+        If fX + fW > SCREEN_X + SCREEN_W Then
             If fHosei = DTRUE Then
-                fX = 480 - fW
+                fX = SCREEN_X + SCREEN_W - fW
             Else
                 fOut = DTRUE
             End If
         End If
 
-        If fY < 0 Then
+        If fY < SCREEN_Y Then
             If fHosei = DTRUE Then
-                fY = 0
+                fY = SCREEN_Y
             Else
                 fOut = DTRUE
             End If
         End If
 
-        If fY + fH > 480 Then
+        If fY + fH > SCREEN_Y + SCREEN_H Then
             If fHosei = DTRUE Then
-                fY = 480 - fH
+                fY = SCREEN_Y + SCREEN_H - fH
             Else
                 fOut = DTRUE
             End If

@@ -23,8 +23,8 @@ Module ValiableAndConstModule
     Public Const FUNC_QUIT As Integer = 600
 
     ''' <summary>
-    ''' The play area runs from x 160 to 480 and y 0 to 480. Sprite.Move writes these edges as
-    ''' literals, so a change here needs the same change there.
+    ''' The play area runs from x 160 to 480 and y 0 to 480. Enemy spawn and target positions write
+    ''' these edges as numbers, so a change here needs the same change there.
     ''' </summary>
     Public Const SCREEN_X As Integer = 160
     Public Const SCREEN_Y As Integer = 0
