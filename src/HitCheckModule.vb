@@ -25,23 +25,23 @@ Module HitCheckModule
 
             If EnemyExist(I) = True Then
 
-                Dim SX As Double, SY As Double, SW As Double, SH As Double
-                SX = EnX(I)
-                SY = EnY(I)
-                SW = EnW(I)
-                SH = EnH(I)
+                Dim EX As Double, EY As Double, EW As Double, EH As Double
+                EX = EnX(I)
+                EY = EnY(I)
+                EW = EnW(I)
+                EH = EnH(I)
 
                 For J = 0 To ShotsMAX()
 
                     If ShotExist(J) = True Then
 
-                        Dim EX As Double, EY As Double, EW As Double, EH As Double
-                        EX = ShotX(J)
-                        EY = ShotY(J)
-                        EW = ShotW(J)
-                        EH = ShotH(J)
+                        Dim SX As Double, SY As Double, SW As Double, SH As Double
+                        SX = ShotX(J)
+                        SY = ShotY(J)
+                        SW = ShotW(J)
+                        SH = ShotH(J)
 
-                        If IsHit(SX, SY, SW, SH, EX, EY, EW, EH) = True Then
+                        If IsHit(EX, EY, EW, EH, SX, SY, SW, SH) = True Then
 
                             Dim Pow As Integer
 
@@ -70,19 +70,19 @@ Module HitCheckModule
 
         Dim I As Integer
 
-        Dim EX As Integer, EY As Integer
+        Dim PX As Integer, PY As Integer
         ' The player's hurtbox is a 6x6 square around the ship's centre, rounded to Integer. For
-        ' example, X 320 and width 32 give a centre of 336, so EX is 333.
-        EX = P6X() + P6W() / 2
-        EY = P6Y() + P6H() / 2
+        ' example, X 320 and width 32 give a centre of 336, so PX is 333.
+        PX = P6X() + P6W() / 2
+        PY = P6Y() + P6H() / 2
 
-        Dim EW As Double, EH As Double
+        Dim PW As Double, PH As Double
 
-        EW = 6
-        EH = 6
+        PW = 6
+        PH = 6
 
-        EX = EX - 3
-        EY = EY - 3
+        PX = PX - 3
+        PY = PY - 3
 
         For I = 0 To BalletsMax()
 
@@ -94,7 +94,7 @@ Module HitCheckModule
                 SW = balW()
                 SH = balH()
 
-                If IsHit(EX, EY, EW, EH, SX, SY, SW, SH) = True And P6isInvincible() = False Then
+                If IsHit(PX, PY, PW, PH, SX, SY, SW, SH) = True And P6isInvincible() = False Then
 
                     DamageP6(1)
                     eraseBallet(I)
@@ -164,14 +164,14 @@ Module HitCheckModule
 
         If P6Exist() = False Then Exit Sub
 
-        Dim EX As Double, EY As Double, EW As Double, EH As Double '自分用
+        Dim PX As Double, PY As Double, PW As Double, PH As Double '自分用
 
         ' Pickups use the full sprite box, not the 6x6 hurtbox. There is no Exit For, so several
         ' power-ups can be taken in one frame.
-        EX = P6X()
-        EY = P6Y()
-        EW = P6W()
-        EH = P6H()
+        PX = P6X()
+        PY = P6Y()
+        PW = P6W()
+        PH = P6H()
 
         Dim I As Integer
         For I = 0 To PowMax()
@@ -186,7 +186,7 @@ Module HitCheckModule
                 SW = PowW(I)
                 SH = PowH(I)
 
-                If IsHit(EX, EY, EW, EH, SX, SY, SW, SH) = True Then
+                If IsHit(PX, PY, PW, PH, SX, SY, SW, SH) = True Then
 
                     Pow = PowType(I)
 
