@@ -324,22 +324,15 @@ Public Class Enemy
         'Kの仕組みは（奇数：間）点（へ）その真下にも点（K）
         '（奇数：点）間（へ）その真下にも点（K）
 
-        Dim vPlot As Double
-        vPlot = pAnglePts
-
-        Dim pStWay As Integer
-
-        pStWay = pWay
-
         Dim vStAng As Double
         ' Angles are in degrees here. Example: 5 ways at 30 gives +60, +30, 0, -30, -60 around the
         ' aim, so the middle shot follows the aim line.
-        vStAng = EasyDX.RadianToAngle(pRad) + (pStWay \ 2) * vPlot
+        vStAng = EasyDX.RadianToAngle(pRad) + (pWay \ 2) * pAnglePts
 
         Dim vAngle As Double
         Dim i As Integer
-        For i = 0 To pStWay - 1
-            vAngle = EasyDX.AngleToRadian(vStAng - vPlot * i)
+        For i = 0 To pWay - 1
+            vAngle = EasyDX.AngleToRadian(vStAng - pAnglePts * i)
             createBallet(pX, pY, vAngle)
         Next
 
@@ -350,22 +343,15 @@ Public Class Enemy
         '音楽記号の（4）羅列を逆さまに        G
         'つまり点間（へ）の次に点K、という配置
 
-        Dim vPlot As Double
-        vPlot = pAnglePts
-
-        Dim pStWay As Integer
-
-        pStWay = pWay
-
         Dim vStAng As Double
         ' Example: 4 ways at 30 gives CInt(2)*30 - 15 = 45, so the shots go at +45, +15, -15, -45
         ' and none flies straight at the aim.
-        vStAng = EasyDX.RadianToAngle(pRad) + CInt(pStWay / 2) * vPlot - vPlot / 2
+        vStAng = EasyDX.RadianToAngle(pRad) + CInt(pWay / 2) * pAnglePts - pAnglePts / 2
 
         Dim vAngle As Double
         Dim i As Integer
-        For i = 0 To pStWay - 1
-            vAngle = EasyDX.AngleToRadian(vStAng - vPlot * i)
+        For i = 0 To pWay - 1
+            vAngle = EasyDX.AngleToRadian(vStAng - pAnglePts * i)
             createBallet(pX, pY, vAngle)
         Next
     End Sub

@@ -14,12 +14,12 @@ Module EnemyModule
     '        ｐX    X
     '        ｐY    Y
     '      pFire   撃ってくるか
-    Public Sub createEnemy(ByVal pEn As Integer, ByVal pX As Integer, ByVal pY As Integer, Optional ByVal pAt As Boolean = False)
+    Public Sub createEnemy(ByVal pType As Integer, ByVal pX As Integer, ByVal pY As Integer, Optional ByVal pFire As Boolean = False)
         Dim i As Integer
         i = EmptyEnemyID()
         ' When every slot is taken, the spawn is dropped without notice.
         If i <> -1 Then
-            oEnemy(i) = New Enemy(pEn, pX, pY, pAt)
+            oEnemy(i) = New Enemy(pType, pX, pY, pFire)
         End If
     End Sub
 
@@ -220,8 +220,6 @@ Module EnemyModule
                 Next
             Case 2
                 Dim vEnType As Integer
-                Dim vEnX As Integer
-                Dim vEnY As Integer
 
                 Dim i As Integer
                 Dim StartX, StartY As Integer
@@ -329,8 +327,6 @@ Module EnemyModule
                 Next
             Case 6
                 Dim vEnType As Integer
-                Dim vEnX As Integer
-                Dim vEnY As Integer
 
                 Dim i As Integer
                 Dim StartX, StartY As Integer
@@ -347,7 +343,6 @@ Module EnemyModule
     End Sub
 
     Public Sub popMidBoss()
-        Dim vType As Integer = 5
         Dim vEnX As Double, vEnY As Integer
 
         vEnX = 160 + EasyDX.dxRnd(240)
