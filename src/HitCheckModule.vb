@@ -21,7 +21,7 @@ Module HitCheckModule
 
         Dim I As Integer, J As Integer
 
-        For I = 0 To EnemiesMAX()
+        For I = 0 To EnemiesMax()
 
             If EnemyExist(I) = True Then
 
@@ -31,7 +31,7 @@ Module HitCheckModule
                 EW = EnW(I)
                 EH = EnH(I)
 
-                For J = 0 To ShotsMAX()
+                For J = 0 To ShotsMax()
 
                     If ShotExist(J) = True Then
 
@@ -127,7 +127,7 @@ Module HitCheckModule
         PX = PX - 3
         PY = PY - 3
 
-        For I = 0 To EnemiesMAX()
+        For I = 0 To EnemiesMax()
 
             If EnemyExist(I) = True Then
 
