@@ -74,7 +74,7 @@ Module ValiableAndConstModule
     Public Const BOMB_NORMAL As Integer = 0
     Public Const BOMB_QUICK As Integer = 1
 
-    'dade'
+    'fade'
     Public Const FADE_NONE As Integer = 0
     ''' <summary>
     ''' Fade kinds for SetFade; VanishMain asks for FADE_GAMEOVER when the player explosion ends.
